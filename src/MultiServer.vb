@@ -1,0 +1,78 @@
+Imports System.Net
+Imports System.Net.Sockets
+''' <summary>
+''' One instance per accepted client; it owns that client's socket and stream.
+''' </summary>
+Public Class MultiServer
+
+    Private ConnectionSocket As Socket
+    Private ConnectionSocketEP As IPEndPoint
+    Private IPString As String
+
+    ''' <summary>
+    ''' Each read returns at most 512 bytes, so 1200 bytes sent take at least three reads
+    ''' (512+512+176), each shown with its own address prefix.
+    ''' </summary>
+    Private Buffer() As Byte = New Byte(511) {}
+
+    Private stream As NetworkStream
+    Private ReceiveCallback As AsyncCallback
+
+    Private FormA As Form1
+
+    Public Sub NewConnection(ByVal SockPar As Socket, ByVal newForm As Form1)
+        Me.FormA = newForm
+
+        Me.ConnectionSocket = SockPar
+        Me.ConnectionSocketEP = CType(Me.ConnectionSocket.RemoteEndPoint, System.Net.IPEndPoint)
+        Me.IPString = Me.ConnectionSocketEP.ToString()
+        stream = New NetworkStream(Me.ConnectionSocket)
+        ReceiveCallback = New AsyncCallback(AddressOf Me.receive_callback)
+
+        Try
+            ' The client is counted only once its first read is pending.
+            stream.BeginRead(Me.Buffer, 0, Me.Buffer.Length, _
+                             ReceiveCallback, Nothing)
+            Me.FormA.nClients += 1
+            Me.FormA.setStatusText("Clients connected: " & Me.FormA.nClients.ToString)
+        Catch ex As Exception
+            Me.closesock()
+        End Try
+    End Sub
+
+    Public Sub receive_callback(ByVal ar As IAsyncResult)
+        Try
+            Dim received As Integer = 0
+            received = stream.EndRead(ar)
+
+            ' EndRead returns 0 when the client closes its side.
+            If received > 0 Then
+                Me.FormA.setText(Me.IPString & ":" & _
+                    System.Text.Encoding.ASCII.GetString(Me.Buffer, 0, received))
+                ' The buffer is reused, so it must be decoded before the next read is issued.
+                Me.stream.BeginRead(Me.Buffer, 0, Me.Buffer.Length, _
+                           Me.ReceiveCallback, Nothing)
+            Else
+                Me.closesock()
+            End If
+        Catch ex As Exception
+            Me.closesock()
+        End Try
+    End Sub
+
+    Public Sub closesock()
+        ' Every close path runs through here, so the displayed count drops once per call.
+        Me.FormA.nClients -= 1
+        Me.FormA.setStatusText("Clients connected: " & Me.FormA.nClients.ToString)
+
+        Try
+            Me.stream.Close()
+
+        Catch ex As Exception
+        End Try
+        ' alles freigeben
+        ConnectionSocket.Shutdown(SocketShutdown.Both)
+        ConnectionSocket.Close()
+    End Sub
+
+End Class
