@@ -85,8 +85,11 @@ Public Class Form1
     End Sub
 
     Private Sub Form1_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        ' Closing the window takes the same shutdown path as the End button.
-        Me.bt_end_Click(Me, Nothing)
+        ' Closing the window takes the same shutdown path as the End button; the close that
+        ' Application.Exit raises in turn is already part of that path.
+        If e.CloseReason <> CloseReason.ApplicationExitCall Then
+            Me.bt_end_Click(Me, Nothing)
+        End If
     End Sub
 
 End Class
