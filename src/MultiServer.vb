@@ -67,11 +67,10 @@ Public Class MultiServer
 
         Try
             Me.stream.Close()
-
+            ' alles freigeben
+            ConnectionSocket.Shutdown(SocketShutdown.Both)
         Catch ex As Exception
         End Try
-        ' alles freigeben
-        ConnectionSocket.Shutdown(SocketShutdown.Both)
         ConnectionSocket.Close()
     End Sub
 
