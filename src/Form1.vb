@@ -19,8 +19,7 @@ Public Class Form1
 
             Do While Me.ServerRun
                 ' Blocks until a client connects. listener.Stop() makes it throw, and the Catch
-                ' below is the normal exit. A non-numeric or out-of-range port also ends here,
-                ' with nothing shown.
+                ' below is the normal exit. A non-numeric, out-of-range or busy port also ends here.
                 ListenSocket = listener.AcceptSocket()
                 If ListenSocket.Connected Then
                     ' No reference is kept here; each client lives on only through its pending
@@ -31,7 +30,11 @@ Public Class Form1
             Loop
 
         Catch ex As Exception
-            ' break from loop caused by Stop()
+            ' break from loop caused by Stop(); any other failure is shown and Listen may be pressed again
+            If Me.ServerRun Then
+                Me.setStatusText(ex.Message)
+                Me.Invoke(Sub() Me.bt_listen.Enabled = True)
+            End If
         End Try
     End Sub
 

@@ -30,11 +30,11 @@ Public Class MultiServer
         ReceiveCallback = New AsyncCallback(AddressOf Me.receive_callback)
 
         Try
-            ' The client is counted only once its first read is pending.
+            ' The client is counted before its first read, since closesock counts it off.
+            Threading.Interlocked.Increment(Me.FormA.nClients)
+            Me.FormA.setStatusText("Clients connected: " & Me.FormA.nClients.ToString)
             stream.BeginRead(Me.Buffer, 0, Me.Buffer.Length, _
                              ReceiveCallback, Nothing)
-            Me.FormA.nClients += 1
-            Me.FormA.setStatusText("Clients connected: " & Me.FormA.nClients.ToString)
         Catch ex As Exception
             Me.closesock()
         End Try
@@ -62,7 +62,7 @@ Public Class MultiServer
 
     Public Sub closesock()
         ' Every close path runs through here, so the displayed count drops once per call.
-        Me.FormA.nClients -= 1
+        Threading.Interlocked.Decrement(Me.FormA.nClients)
         Me.FormA.setStatusText("Clients connected: " & Me.FormA.nClients.ToString)
 
         Try

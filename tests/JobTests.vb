@@ -34,13 +34,14 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Listen_WithANonNumericPortListensNowhereAndEndStillEnds()
+    Public Sub Listen_WithANonNumericPortListensNowhereShowsTheErrorAndMayBeRetried()
         Using program As New RunningProgram()
             program.Type("tb_port", "abc")
             program.Click("bt_listen")
-            Thread.Sleep(500)
+            Assert.True(RunningProgram.WaitUntil(Function() CBool(program.Form.Invoke(Function() program.Form.Controls.Find("bt_listen", True)(0).Enabled))))
             Assert.Null(program.Form.listener)
-            Assert.Equal("not connected", program.Status())
+            Assert.NotEqual("not connected", program.Status())
+            Connect(program.Listen("0")).Close()
             program.Click("bt_end")
             Assert.True(program.Ended())
         End Using
