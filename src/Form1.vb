@@ -2,6 +2,8 @@ Public Class Form1
 
     Private Listenthread As Threading.Thread
     Public nClients As Integer
+    ' Held by each MultiServer while it changes nClients and shows it, so the counts shown keep their order.
+    Public nClientsLock As New Object
     Public ServerRun As Boolean
     Public ListenSocket As Net.Sockets.Socket
     Public listener As Net.Sockets.TcpListener

@@ -31,8 +31,10 @@ Public Class MultiServer
 
         Try
             ' The client is counted before its first read, since closesock counts it off.
-            Threading.Interlocked.Increment(Me.FormA.nClients)
-            Me.FormA.setStatusText("Clients connected: " & Me.FormA.nClients.ToString)
+            SyncLock Me.FormA.nClientsLock
+                Me.FormA.nClients += 1
+                Me.FormA.setStatusText("Clients connected: " & Me.FormA.nClients.ToString)
+            End SyncLock
             stream.BeginRead(Me.Buffer, 0, Me.Buffer.Length, _
                              ReceiveCallback, Nothing)
         Catch ex As Exception
@@ -62,8 +64,10 @@ Public Class MultiServer
 
     Public Sub closesock()
         ' Every close path runs through here, so the displayed count drops once per call.
-        Threading.Interlocked.Decrement(Me.FormA.nClients)
-        Me.FormA.setStatusText("Clients connected: " & Me.FormA.nClients.ToString)
+        SyncLock Me.FormA.nClientsLock
+            Me.FormA.nClients -= 1
+            Me.FormA.setStatusText("Clients connected: " & Me.FormA.nClients.ToString)
+        End SyncLock
 
         Try
             Me.stream.Close()

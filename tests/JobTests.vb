@@ -109,6 +109,7 @@ Public Class JobTests
                 Assert.True(RunningProgram.WaitUntil(Function() program.Text("tb_receive").EndsWith(Address(b) & "after the reset")))
                 Assert.Equal("Clients connected: 2", program.Status())
             End Using
+            Assert.True(RunningProgram.WaitUntil(Function() program.Status() = "Clients connected: 0"))
         End Using
     End Sub
 

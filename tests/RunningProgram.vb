@@ -22,7 +22,7 @@ Friend Class RunningProgram
         UiThread.IsBackground = True
         UiThread.Start()
         WaitUntil(Function() Not UiThread.IsAlive OrElse
-                      Application.OpenForms.OfType(Of Form1)().Any(Function(f) f.Visible))
+                      Application.OpenForms.OfType(Of Form1)().Any(Function(f) f.Created))
         Assert.Null(Failure)
         Form = Application.OpenForms.OfType(Of Form1)().First()
     End Sub
