@@ -15,7 +15,7 @@ Public Class Form1
         ListenSocket = Nothing
         Try
             listener = New Net.Sockets.TcpListener( _
-                  System.Net.IPAddress.Parse("0.0.0.0"), _
+                  System.Net.IPAddress.Any, _
                   Integer.Parse(Me.tb_port.Text))
             Me.listener.Start()
 
