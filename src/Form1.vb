@@ -5,14 +5,14 @@ Public Class Form1
     ' Held by each MultiServer while it changes nClients and shows it, so the counts shown keep their order.
     Public nClientsLock As New Object
     Public ServerRun As Boolean
-    Public ListenSocket As Net.Sockets.Socket
+    Public ClientSocket As Net.Sockets.Socket
     Public listener As Net.Sockets.TcpListener
 
     ''' <summary>
     ''' Runs on its own thread and binds on all local interfaces at the port typed in tb_port.
     ''' </summary>
     Private Sub listen_thread()
-        ListenSocket = Nothing
+        ClientSocket = Nothing
         Try
             listener = New Net.Sockets.TcpListener( _
                   System.Net.IPAddress.Any, _
@@ -22,12 +22,12 @@ Public Class Form1
             Do While Me.ServerRun
                 ' Blocks until a client connects. listener.Stop() makes it throw, and the Catch
                 ' below is the normal exit. A non-numeric, out-of-range or busy port also ends here.
-                ListenSocket = listener.AcceptSocket()
-                If ListenSocket.Connected Then
+                ClientSocket = listener.AcceptSocket()
+                If ClientSocket.Connected Then
                     ' No reference is kept here; each client lives on only through its pending
                     ' read callback.
                     Dim NewConnection As New MultiServer
-                    NewConnection.NewConnection(ListenSocket, Me)
+                    NewConnection.NewConnection(ClientSocket, Me)
                 End If
             Loop
 
